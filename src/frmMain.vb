@@ -78,7 +78,7 @@ Public Class frmMain
         Else
             If Me.btnDir.Enabled = True Then Me.btnDir.Enabled = False
         End If
-        ToolTip1.SetToolTip(DirectCast(sender, Windows.Forms.Control), sender.selectedItem.ToString())
+        ToolTip1.SetToolTip(DirectCast(sender, Windows.Forms.Control), CStr(sender.selectedItem))
     End Sub
 
     ''' <summary>
@@ -208,9 +208,9 @@ Public Class frmMain
             Dim TotalB(1) As Single
             Dim scheme As Direction._scheme
 
-            ' The selected list index is used as an index into routes, and every scheme of that
-            ' route is printed.
-            For Each scheme In ProFunction.dir.result.routes.Item(Me.lstPaths.SelectedIndex).scheme
+            ' The list holds one entry per scheme, in routes order, so the selected index counts
+            ' schemes across all routes and that one scheme is printed.
+            For Each scheme In ProFunction.dir.result.routes.SelectMany(Function(route) route.scheme).Skip(Me.lstPaths.SelectedIndex).Take(1)
                 ListString = Nothing
                 Dim transC As Integer = 0
                 Dim transV As Byte = 0
@@ -329,7 +329,7 @@ Public Class frmMain
     End Sub
 
     Private Sub lstPaths_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstPaths.SelectedIndexChanged
-        ToolTip1.SetToolTip(DirectCast(sender, Windows.Forms.Control), sender.selectedItem.ToString())
+        ToolTip1.SetToolTip(DirectCast(sender, Windows.Forms.Control), CStr(sender.selectedItem))
         ShowResult()
     End Sub
 

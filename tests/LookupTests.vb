@@ -73,6 +73,13 @@ Public Class LookupTests
             Assert.DoesNotContain("<", form.txtResult.Text)
             Assert.Contains("站内换乘地铁2号线，从宣武门到前门" & vbNewLine & "---" & vbNewLine & "距离：1.900公里；" & vbNewLine & "总距离：2.700公里；" & vbNewLine & "票价：2元", form.txtResult.Text)
             Assert.Contains("总票价(无折扣)：2元；" & vbNewLine & "公交卡：2.00元；" & vbNewLine & "学生证：2.00元；", form.txtResult.Text)
+            ' With every scheme in one route, each entry still shows its own scheme alone.
+            Dim shown = form.txtResult.Text
+            Dim found = CType(GetType(frmMain).GetNestedType("ProFunction", BindingFlags.NonPublic).GetField("dir").GetValue(Nothing), BaiduMapAPI.Direction.DirectionResults)
+            found.result.routes = {New BaiduMapAPI.Direction._routes With {.scheme = found.result.routes.SelectMany(Function(route) route.scheme).ToList()}}
+            form.lstPaths.SelectedIndex = 0
+            form.lstPaths.SelectedItem = "地铁4号线|地铁2号线|"
+            Assert.Equal(shown, form.txtResult.Text)
         End Using
     End Sub
 
