@@ -38,7 +38,7 @@ Public Class frmMain
     ''' <summary>
     ''' Disables both lookup buttons. Only the worker threads turn them back on, through updateCtrl.
     ''' </summary>
-    Private Sub LocKBtn(ByVal mode As Boolean)
+    Private Sub LockBtn(ByVal mode As Boolean)
         btnDir.Enabled = False
         btnSUG.Enabled = False
     End Sub
@@ -93,7 +93,7 @@ Public Class frmMain
     End Sub
 
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        LocKBtn(False)
+        LockBtn(False)
         ' Setting SelectedIndex raises cmb_SelectedIndexChanged, which fills txtTips. ShowResult
         ' does nothing yet because no path is selected.
         Me.cmbBus.SelectedIndex = 0
@@ -101,7 +101,7 @@ Public Class frmMain
     End Sub
 
     Private Sub btnSUG_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSUG.Click
-        LocKBtn(False)
+        LockBtn(False)
         ' The text is copied before the thread starts so the worker never reads controls.
         ProFunction.txtFrom = Me.txtFrom.Text
         ProFunction.txtTo = Me.txtTo.Text
