@@ -113,8 +113,6 @@ Public Class frmMain
 
     Private Sub Request_SUG()
         Dim suggestion(1) As PlaceSuggestion.SuggestionResults
-        suggestion(0) = New PlaceSuggestion.SuggestionResults
-        suggestion(1) = New PlaceSuggestion.SuggestionResults
 
         Dim sgt As New PlaceSuggestion
         suggestion(0) = sgt.GetSuggestion(ProFunction.ak, ProFunction.txtFrom, ProFunction.city)
@@ -152,7 +150,6 @@ Public Class frmMain
 
     Private Sub Request_DIR()
         Dim dir As New Direction
-        ProFunction.dir = New Direction.DirectionResults
         ProFunction.dir = dir.GetDirection(ProFunction.ak, ProFunction.txtFrom, ProFunction.txtTo, ProFunction.city)
 
         If ProFunction.dir.status = 0 Then '无错误
