@@ -168,8 +168,8 @@ Public Class frmMain
                             Else
                                 ' Captures the text between "或" and ")<", which is shown as the
                                 ' alternative line in parentheses.
-                                Dim ptr As New System.Text.RegularExpressions.Regex("(?<=或)\S+(?=\)\<)", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                                Dim matchstr As System.Text.RegularExpressions.Match = ptr.Match(steps(0).stepInstruction)
+                                Dim reg As New System.Text.RegularExpressions.Regex("(?<=或)\S+(?=\)\<)", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                                Dim matchstr As System.Text.RegularExpressions.Match = reg.Match(steps(0).stepInstruction)
                                 If matchstr.ToString() <> Nothing Then
                                     routeText = routeText & steps(0).vehicle.name & "(或" & matchstr.ToString() & ")" & "|"
                                 Else
@@ -222,12 +222,12 @@ Public Class frmMain
                     ' Strips the font and bold tags from the instruction before display. Every
                     ' match is taken from the unmodified instruction.
                     Dim reg As New Regex("\<font color\=""#\w{6}"">", RegexOptions.IgnoreCase)
-                    For Each stepPtr In reg.Matches(steps(0).stepInstruction)
-                        rateS = rateS.Replace(stepPtr.ToString, "")
+                    For Each fontTag In reg.Matches(steps(0).stepInstruction)
+                        rateS = rateS.Replace(fontTag.ToString, "")
                     Next
                     reg = New Regex("\</font>", RegexOptions.IgnoreCase)
-                    For Each stepPtr In reg.Matches(steps(0).stepInstruction)
-                        rateS = rateS.Replace(stepPtr.ToString, "")
+                    For Each fontTag In reg.Matches(steps(0).stepInstruction)
+                        rateS = rateS.Replace(fontTag.ToString, "")
                     Next
                     rateS = rateS.Replace("<b>", "")
                     rateS = rateS.Replace("</b>", "")
@@ -259,12 +259,12 @@ Public Class frmMain
                                 Dim tmp As String
                                 tmp = scheme.steps(transV + 1)(0).stepInstruction
                                 reg = New Regex("\<font color\=""#\w{6}"">", RegexOptions.IgnoreCase)
-                                For Each stepPtr In reg.Matches(scheme.steps(transV + 1)(0).stepInstruction)
-                                    tmp = tmp.Replace(stepPtr.ToString, "")
+                                For Each fontTag In reg.Matches(scheme.steps(transV + 1)(0).stepInstruction)
+                                    tmp = tmp.Replace(fontTag.ToString, "")
                                 Next
                                 reg = New Regex("\</font>", RegexOptions.IgnoreCase)
-                                For Each stepPtr In reg.Matches(scheme.steps(transV + 1)(0).stepInstruction)
-                                    tmp = tmp.Replace(stepPtr.ToString, "")
+                                For Each fontTag In reg.Matches(scheme.steps(transV + 1)(0).stepInstruction)
+                                    tmp = tmp.Replace(fontTag.ToString, "")
                                 Next
                                 tmp = tmp.Replace("<b>", "")
                                 tmp = tmp.Replace("</b>", "")
