@@ -209,8 +209,8 @@ Public Class frmMain
             ' schemes across all routes and that one scheme is printed.
             For Each scheme In ProFunction.dir.result.routes.SelectMany(Function(route) route.scheme).Skip(Me.lstPaths.SelectedIndex).Take(1)
                 ListString = Nothing
-                Dim transC As Integer = 0
-                Dim transV As Byte = 0
+                Dim totalFare As Integer = 0
+                Dim stepIndex As Byte = 0
 
                 ' TotalB(0) holds the transit-card discount and TotalB(1) the student discount,
                 ' summed over bus legs only.
@@ -252,18 +252,17 @@ Public Class frmMain
                                 rateS = rateS & vbNewLine & "---" & vbNewLine & "距离：" & FormatNumber(steps(0).distance / 1000, 3) & "公里；" & vbNewLine & "票价(无折扣)：" & rate & "元；" & vbNewLine & "一卡通：" & FormatNumber(rate / 2, 2) & "元；" & vbNewLine & "学生卡：" & FormatNumber(rate / 4, 2) & "元；" & vbNewLine
                             End If
                         ElseIf steps(0).vehicle.type = 1 Then  '地铁'
-                            ' transV is the index of the current step, used to look at the next
-                            ' step.
-                            If scheme.steps.Count > transV + 1 Then  '判断是否最后一段'
+                            ' stepIndex points at the current step, so the next step can be read.
+                            If scheme.steps.Count > stepIndex + 1 Then  '判断是否最后一段'
                                 '判断下段是否地铁换乘'
                                 Dim tmp As String
-                                tmp = scheme.steps(transV + 1)(0).stepInstruction
+                                tmp = scheme.steps(stepIndex + 1)(0).stepInstruction
                                 reg = New Regex("\<font color\=""#\w{6}"">", RegexOptions.IgnoreCase)
-                                For Each fontTag In reg.Matches(scheme.steps(transV + 1)(0).stepInstruction)
+                                For Each fontTag In reg.Matches(scheme.steps(stepIndex + 1)(0).stepInstruction)
                                     tmp = tmp.Replace(fontTag.ToString, "")
                                 Next
                                 reg = New Regex("\</font>", RegexOptions.IgnoreCase)
-                                For Each fontTag In reg.Matches(scheme.steps(transV + 1)(0).stepInstruction)
+                                For Each fontTag In reg.Matches(scheme.steps(stepIndex + 1)(0).stepInstruction)
                                     tmp = tmp.Replace(fontTag.ToString, "")
                                 Next
                                 tmp = tmp.Replace("<b>", "")
@@ -311,15 +310,15 @@ Public Class frmMain
                         End If
                     End If
 
-                    ' transC sums undiscounted fares. Resetting rate to 0 keeps walking and
+                    ' totalFare sums undiscounted fares. Resetting rate to 0 keeps walking and
                     ' deferred subway legs from adding a fare.
-                    transC = transC + rate
+                    totalFare = totalFare + rate
                     ListString = ListString & rateS & vbNewLine & vbNewLine
-                    transV = transV + 1
+                    stepIndex = stepIndex + 1
                     rate = 0
                 Next
                 ' Subway fares are never discounted, because only bus legs add to TotalB.
-                Me.txtResult.Text = Me.txtResult.Text & ListString & vbNewLine & "----------------" & vbNewLine & "总票价(无折扣)：" & transC & "元；" & vbNewLine & "公交卡：" & FormatNumber(transC - TotalB(0), 2) & "元；" & vbNewLine & "学生证：" & FormatNumber(transC - TotalB(1), 2) & "元；" & vbNewLine & vbNewLine & "===================="
+                Me.txtResult.Text = Me.txtResult.Text & ListString & vbNewLine & "----------------" & vbNewLine & "总票价(无折扣)：" & totalFare & "元；" & vbNewLine & "公交卡：" & FormatNumber(totalFare - TotalB(0), 2) & "元；" & vbNewLine & "学生证：" & FormatNumber(totalFare - TotalB(1), 2) & "元；" & vbNewLine & vbNewLine & "===================="
             Next
         End If
 
